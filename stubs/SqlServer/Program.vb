@@ -1,7 +1,7 @@
 ' Stand-in for SQL Server, for running and testing the converter where no SQL Server can be had.
 ' It speaks just enough TDS on 127.0.0.1 for Mono's System.Data.SqlClient (pre-login without
-' encryption, one login, SQL batches) and hands each batch to SQLite, through Microsoft.Data.Sqlite,
-' on <data>/<database>.db. It has no result sets, RPC, transactions or encryption.
+' encryption, one login, SQL batches, transactions) and hands each batch to SQLite, through
+' Microsoft.Data.Sqlite, on <data>/<database>.db. It has no result sets, RPC or encryption.
 '   dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --login sa --password SECRET
 '       [--port 1433] [--data DATA] [--create Planning]
 ' --create makes <data>/<name>.db afresh from v214.sql, a v2.1.4 database, before listening.
@@ -72,6 +72,8 @@ Module Program
                             db = Login(message, writer)
                         Case &H1 ' SQL batch
                             RunBatch(db, message, writer)
+                        Case &HE ' Transaction manager request
+                            Transact(db, message, writer)
                     End Select
                     Send(stream, answer.ToArray())
                     If type = &H10 AndAlso db Is Nothing Then Exit Do
@@ -141,6 +143,23 @@ Module Program
                 ErrorToken(writer, ex.SqliteErrorCode, 16, ex.Message)
             End Try
         End Using
+    End Sub
+
+    ' Begins (5), commits (7) or rolls back (8) a transaction on SQLite; ENVCHANGE 8, 9 or 10 tells
+    ' SqlClient of it with the transaction's descriptor as the new or the old value.
+    Private Sub Transact(db As SqliteConnection, message As Byte(), writer As BinaryWriter)
+        Dim request = BitConverter.ToUInt16(message, BitConverter.ToInt32(message, 0))
+        Dim begin = request = 5
+        Using command = db.CreateCommand()
+            command.CommandText = If(begin, "BEGIN", If(request = 7, "COMMIT", "ROLLBACK"))
+            command.ExecuteNonQuery()
+        End Using
+        Token(writer, &HE3, Sub(w)
+                                w.Write(CByte(If(begin, 8, request + 2)))
+                                w.Write(CByte(If(begin, 8, 0))) : If begin Then w.Write(1L)
+                                w.Write(CByte(If(begin, 0, 8))) : If Not begin Then w.Write(1L)
+                            End Sub)
+        Done(writer, 0, 0)
     End Sub
 
     ' ERROR token, then DONE with its error bit.
