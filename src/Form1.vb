@@ -132,10 +132,16 @@ Public Class Form1
             ConnectionString = "Server=" & (strServerName) & ";" & "Database=" & (strDatabaseName) & ";" & "User Id=" & (strUserName) & ";" & "Password=" & (strPassword) & ";"
             ConString = ConnectionString
 
-            con = New SqlConnection(ConString)
             ' Opening first checks server, database and login before either file is rewritten;
-            ' nothing here catches the exception, so a failed login leaves both files untouched.
-            con.Open()
+            ' a failed login is shown and leaves both files untouched.
+            Try
+                con = New SqlConnection(ConString)
+                con.Open()
+            Catch ex As Exception
+                Me.Cursor = Cursors.Default
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "RUIS Database Creator")
+                Exit Sub
+            End Try
             cmd1 = con.CreateCommand()
 
             ' UID is a synonym that SqlClient accepts for User Id.

@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports System.IO
 Imports Mono.Data.Sqlite
 Imports RUIS_Database_Converter_v2._3
@@ -26,14 +25,10 @@ Public Class ConvertTests
         Return form
     End Function
 
-    Private Shared Sub ClickConvert(form As Form1)
-        FormTests.Box(Of Button)(form, "Button1").PerformClick()
-    End Sub
-
     ' The message of the box that the click shows, answered OK.
     Private Shared Function Convert(form As Form1) As String
         Using answer As New DialogAnswer("OK")
-            ClickConvert(form)
+            FormTests.Box(Of Button)(form, "Button1").PerformClick()
             Return answer.Shown
         End Using
     End Function
@@ -93,12 +88,13 @@ Public Class ConvertTests
     End Sub
 
     <Fact>
-    Public Sub AWrongPasswordThrowsAndLeavesBothFiles()
+    Public Sub AWrongPasswordIsShownAndLeavesBothFiles()
         File.WriteAllText(Path.Combine(Folder, "db1.txt"), "earlier")
         File.WriteAllText(Path.Combine(Folder, "databaseConnection.txt"), "@1,old1,Alpha,user1,pw1,0" & vbLf & "@End")
         Using form = FilledForm()
             form.Controls("TextBox4").Text = "wrong"
-            Assert.Throws(Of SqlException)(Sub() ClickConvert(form))
+            Assert.StartsWith("Login failed for user 'sa'.", Convert(form))
+            Assert.Equal(Cursors.Default, form.Cursor)
         End Using
         Assert.Equal("earlier", File.ReadAllText(Path.Combine(Folder, "db1.txt")))
         Assert.Equal("@1,old1,Alpha,user1,pw1,0" & vbLf & "@End", File.ReadAllText(Path.Combine(Folder, "databaseConnection.txt")))
