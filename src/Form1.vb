@@ -163,36 +163,38 @@ Public Class Form1
             j = 0
             i = 0
             ReDim Preserve InStr(1, j)
-            ' This file is read only after db1.txt has already been replaced; if it is missing in
-            ' the chosen folder, the parser throws and the new db1.txt stays.
-            Using MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(txtFile)
-                MyReader.TextFieldType = FileIO.FieldType.Delimited
-                ' Tab as the delimiter keeps each comma-separated line whole as one field, so it
-                ' can be written back unchanged.
-                MyReader.SetDelimiters(vbTab)
-                Dim currentRow As String()
-                Dim currentField As String
+            ' This file is read only after db1.txt has already been replaced; a folder that has
+            ' none yet reads as an empty file.
+            If System.IO.File.Exists(txtFile) Then
+                Using MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(txtFile)
+                    MyReader.TextFieldType = FileIO.FieldType.Delimited
+                    ' Tab as the delimiter keeps each comma-separated line whole as one field, so it
+                    ' can be written back unchanged.
+                    MyReader.SetDelimiters(vbTab)
+                    Dim currentRow As String()
+                    Dim currentField As String
 
-                'Loop through all fields in the file.
-                'If any lines are corrupt, skip them and continue parsing.
-                While Not MyReader.EndOfData
-                    Try
-                        currentRow = MyReader.ReadFields()
-                        ' k stays 1, so a line's only field lands in InStr(1, j); the first bound
-                        ' of 1 is enough.
-                        k = 1
-                        i = i + 1
-                        For Each currentField In currentRow
-                            InStr(k, j) = currentField
-                        Next
-                    Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
+                    'Loop through all fields in the file.
+                    'If any lines are corrupt, skip them and continue parsing.
+                    While Not MyReader.EndOfData
+                        Try
+                            currentRow = MyReader.ReadFields()
+                            ' k stays 1, so a line's only field lands in InStr(1, j); the first bound
+                            ' of 1 is enough.
+                            k = 1
+                            i = i + 1
+                            For Each currentField In currentRow
+                                InStr(k, j) = currentField
+                            Next
+                        Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
+                            j = j + 1
+                        End Try
                         j = j + 1
-                    End Try
-                    j = j + 1
-                    ReDim Preserve InStr(1, j)
-                End While
+                        ReDim Preserve InStr(1, j)
+                    End While
 
-            End Using
+                End Using
+            End If
 
             ' Six fields matching the indexes Form1_Load reads back: 0 "@n", 1 server, 2 database,
             ' 3 login, 4 password, 5 "0". Load's array stops at index 5, so adding a field here
