@@ -198,8 +198,8 @@ Public Class Form1
 
             ' Six fields matching the indexes Form1_Load reads back: 0 "@n", 1 server, 2 database,
             ' 3 login, 4 password, 5 "0". Load's array stops at index 5, so adding a field here
-            ' means widening it there too.
-            Dim ConfigString As String = "@" & j & "," & strServerName & "," & strDatabaseName & "," & strUserName & "," & strPassword & ",0"
+            ' means widening it there too; SettingsField keeps a comma in a value from adding one.
+            Dim ConfigString As String = "@" & j & "," & SettingsField(strServerName) & "," & SettingsField(strDatabaseName) & "," & SettingsField(strUserName) & "," & SettingsField(strPassword) & ",0"
 
             Dim file As System.IO.StreamWriter
             Dim ColValue1 As Integer
@@ -246,6 +246,17 @@ Public Class Form1
             Me.Cursor = Cursors.Default
         End If
    End Sub
+
+    ''' <summary>
+    ''' A value as one field of a settings line: enclosed in quotes, its own quotes doubled, when it
+    ''' holds a comma or a quote, so that the comma-delimited parser in Form1_Load reads it back whole.
+    ''' </summary>
+    Private Function SettingsField(ByVal value As String) As String
+        If value.Contains(",") Or value.Contains("""") Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
 
     ''' <summary>
     ''' Applies the schema changes to the database named in ComboBox1, using the same server and
