@@ -288,11 +288,13 @@ Public Class Form1
         ' showing the failure message.
         con.Open()
         cmd1 = con.CreateCommand()
+        Dim tran As SqlTransaction = con.BeginTransaction()
+        cmd1.Transaction = tran
 
         Dim queryString As String
-        ' Each statement runs on its own with no transaction; the first failure jumps to the Catch
-        ' and everything already applied stays. Because the first CREATE TABLE fails once the
-        ' table exists, a second run stops there and changes nothing.
+        ' All statements run in one transaction; the first failure jumps to the Catch, which rolls
+        ' back everything already applied, so the conversion can be run again. Because the first
+        ' CREATE TABLE fails once the table exists, a second run stops there and changes nothing.
         Try
 
             queryString = " CREATE TABLE [EVENT TYPE]("
@@ -611,9 +613,11 @@ Public Class Form1
             cmd1.CommandText = queryString
             cmd1.ExecuteNonQuery()
 
+            tran.Commit()
             ' Shown only when every statement above has succeeded.
             MsgBox("Database: " & strDatabaseName & " has been converted successfully!", vbInformation + vbOKOnly, "RUIS Database Manager")
         Catch ex As Exception
+            tran.Rollback()
             MsgBox("Database: " & strDatabaseName & " could not be converted!", vbCritical + vbOKOnly, "RUIS Database Manager")
         End Try
 
