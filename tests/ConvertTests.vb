@@ -11,7 +11,8 @@ Public Class ConvertTests
     Implements IDisposable
 
     Private Const Password As String = "Secret-23"
-    Private Shared ReadOnly DatabaseFile As String = Path.Combine(Path.GetDirectoryName(GetType(Form1).Assembly.Location), "..", "..", "..", "..", "stubs", "SqlServer", "DATA", "Planning.db")
+    Private Shared ReadOnly ProgramFolder As String = Path.GetDirectoryName(GetType(Form1).Assembly.Location)
+    Private Shared ReadOnly DatabaseFile As String = Path.Combine(ProgramFolder, "..", "..", "..", "..", "stubs", "SqlServer", "DATA", "Planning.db")
     Private ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
 
     Private Function FilledForm() As Form1
@@ -64,13 +65,31 @@ Public Class ConvertTests
     <Fact>
     Public Sub ConvertRecordsTheConnectionAndConvertsTheDatabaseOnce()
         Dim saved = {"@1,old1,Alpha,user1,pw1,0", "@2,old2,Beta,user2,pw2,0"}
-        File.WriteAllLines(Path.Combine(Folder, "databaseConnection.txt"), saved.Append("@End"))
         Using form = FilledForm()
-            Assert.Equal("Database: Planning has been converted successfully!", Convert(form))
-            Assert.Equal({"Server=localhost;Database=Planning;UID=sa;Password=" & Password & ";"},
-                         File.ReadAllLines(Path.Combine(Folder, "db1.txt")))
-            Assert.Equal(saved.Concat({"@3,localhost,Planning,sa," & Password & ",0", "@End"}),
+            ' A server with its port after a comma.
+            form.Controls("TextBox1").Text = "localhost,1433"
+            ' A statement that fails midway (a missing table) leaves the database as it was; the
+            ' folder had no settings file yet and now holds the new line.
+            Values("ALTER TABLE [REPORT TEMPLATE] RENAME TO [MISSING]")
+            Assert.Equal("Database: Planning could not be converted!", Convert(form))
+            Assert.DoesNotContain("EVENT TYPE", Values("SELECT name FROM sqlite_master"))
+            Assert.Equal({"@0,""localhost,1433"",Planning,sa," & Password & ",0", "@End"},
                          File.ReadAllLines(Path.Combine(Folder, "databaseConnection.txt")))
+            Values("ALTER TABLE [MISSING] RENAME TO [REPORT TEMPLATE]")
+
+            File.WriteAllLines(Path.Combine(Folder, "databaseConnection.txt"), saved.Append("@End"))
+            Assert.Equal("Database: Planning has been converted successfully!", Convert(form))
+            Assert.Equal({"Server=localhost,1433;Database=Planning;UID=sa;Password=" & Password & ";"},
+                         File.ReadAllLines(Path.Combine(Folder, "db1.txt")))
+            Assert.Equal(saved.Concat({"@3,""localhost,1433"",Planning,sa," & Password & ",0", "@End"}),
+                         File.ReadAllLines(Path.Combine(Folder, "databaseConnection.txt")))
+            ' The next start reads the new line back whole.
+            File.Copy(Path.Combine(Folder, "databaseConnection.txt"), Path.Combine(ProgramFolder, "databaseConnection.txt"), True)
+            Using started As New Form1()
+                started.Show()
+                Assert.Equal({"localhost,1433", "Planning", "sa", Password},
+                             {"TextBox1", "ComboBox1", "TextBox3", "TextBox4"}.Select(Function(name) started.Controls(name).Text))
+            End Using
             Dim tables = Values("SELECT name FROM sqlite_master")
             For Each table In {"EVENT TYPE", "MASTER EVENT TYPE", "EVENT PROFILE", "FILTER DAY", "DASHBOARD SETTING"}
                 Assert.Contains(table, tables)
