@@ -14,8 +14,7 @@ Public Class Form1
         Dim txtFile As String
 
         Dim i, j, k As Integer
-        ' This local InStr hides the InStr function within this method.
-        Dim InStr As Object
+        Dim Fields As Object
 
         'Clean Start
         Dim count As Integer = Me.ComboBox1.Items.Count
@@ -36,7 +35,7 @@ Public Class Form1
         ' ReDim Preserve can only resize the last dimension, so lines go in the second index and
         ' fields in the first. The bound 5 allows six fields (0 to 5) per line; row 0 stays unused
         ' because j starts at 1.
-        ReDim Preserve InStr(5, j)
+        ReDim Preserve Fields(5, j)
         ' The file must exist in the program folder; the parser throws otherwise and nothing in
         ' this method catches it.
         Using MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(txtFile)
@@ -53,7 +52,7 @@ Public Class Form1
                     k = 0
                     i = i + 1
                     For Each currentField In currentRow
-                        InStr(k, j) = currentField
+                        Fields(k, j) = currentField
                         k = k + 1
                     Next
                 Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
@@ -62,28 +61,28 @@ Public Class Form1
                     j = j + 1
                 End Try
                 j = j + 1
-                ReDim Preserve InStr(5, j)
+                ReDim Preserve Fields(5, j)
             End While
 
         End Using
 
         ' Every line but the last is listed: Button1 writes this file ending with an @End line.
         ' Three lines (two saved settings, then @End) leave j at 4 after the loop, so j - 2 = 2
-        ' and rows 1 and 2 are used. At least one settings line must precede @End, or InStr(1, j)
+        ' and rows 1 and 2 are used. At least one settings line must precede @End, or Fields(1, j)
         ' below is read at a negative index.
         j = j - 2
 
         For k = 1 To j
-            dbName = InStr(2, k)
+            dbName = Fields(2, k)
             ComboBox1.Items.Add(dbName)
         Next
 
         ' Fields 1, 3 and 4 of the last settings line fill the server, login and password boxes;
         ' the database name is the one from the final loop pass, so all come from the same line.
-        TextBox1.Text = InStr(1, j)
+        TextBox1.Text = Fields(1, j)
         ComboBox1.Text = dbName
-        TextBox3.Text = InStr(3, j)
-        TextBox4.Text = InStr(4, j)
+        TextBox3.Text = Fields(3, j)
+        TextBox4.Text = Fields(4, j)
         Me.Refresh()
     End Sub
 
@@ -107,7 +106,7 @@ Public Class Form1
             Dim cmd1 As SqlCommand
             Dim queryString As String
             Dim data As String()
-            Dim InStr As Object
+            Dim Fields As Object
             'Start code
 
             Folder = My.Application.Info.DirectoryPath
@@ -162,7 +161,7 @@ Public Class Form1
             'End Code
             j = 0
             i = 0
-            ReDim Preserve InStr(1, j)
+            ReDim Preserve Fields(1, j)
             ' This file is read only after db1.txt has already been replaced; a folder that has
             ' none yet reads as an empty file.
             If System.IO.File.Exists(txtFile) Then
@@ -179,18 +178,18 @@ Public Class Form1
                     While Not MyReader.EndOfData
                         Try
                             currentRow = MyReader.ReadFields()
-                            ' k stays 1, so a line's only field lands in InStr(1, j); the first bound
+                            ' k stays 1, so a line's only field lands in Fields(1, j); the first bound
                             ' of 1 is enough.
                             k = 1
                             i = i + 1
                             For Each currentField In currentRow
-                                InStr(k, j) = currentField
+                                Fields(k, j) = currentField
                             Next
                         Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
                             j = j + 1
                         End Try
                         j = j + 1
-                        ReDim Preserve InStr(1, j)
+                        ReDim Preserve Fields(1, j)
                     End While
 
                 End Using
@@ -216,7 +215,7 @@ Public Class Form1
                 ' @End are added, giving four lines. An empty file gives j = 0, so only the new
                 ' line and @End are written.
                 For ColValue1 = 0 To j - 2
-                    ColValue = InStr(1, ColValue1)
+                    ColValue = Fields(1, ColValue1)
                     ColValue2 = Mid(ColValue, 1, 4)
                     If ColValue2 = "@End" Then
                     Else
