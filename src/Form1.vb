@@ -146,8 +146,8 @@ Public Class Form1
             ' UID is a synonym that SqlClient accepts for User Id.
             Dim dbConnectionString As String = "Server=" & (strServerName) & ";" & "Database=" & (strDatabaseName) & ";" & "UID=" & (strUserName) & ";" & "Password=" & (strPassword) & ";"
             ' FileMode.Create truncates, so db1.txt always holds just this one line.
-            Dim FileName As FileStream = New FileStream(txtFile2, FileMode.Create, FileAccess.Write, FileShare.None)
-            Dim StrmWriter As StreamWriter = New StreamWriter(FileName)
+            Dim db1FileStrm As FileStream = New FileStream(txtFile2, FileMode.Create, FileAccess.Write, FileShare.None)
+            Dim StrmWriter As StreamWriter = New StreamWriter(db1FileStrm)
             StrmWriter.WriteLine(dbConnectionString.ToString())
 
             If Not (StrmWriter Is Nothing) Then
@@ -155,7 +155,7 @@ Public Class Form1
                 StrmWriter.Close()
             End If
 
-            FileName = Nothing
+            db1FileStrm = Nothing
             StrmWriter = Nothing
             dbConnectionString = Nothing
             'End Code
