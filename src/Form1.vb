@@ -101,7 +101,6 @@ Public Class Form1
             MsgBox("Please Enter A SQL Server Password", MsgBoxStyle.Exclamation, "RUIS Database Creator")
         Else
             Dim ConnectionString As String
-            Dim ConString As String
             Dim con As SqlConnection
             Dim cmd1 As SqlCommand
             Dim queryString As String
@@ -129,12 +128,11 @@ Public Class Form1
             str = ComboBox1.Text
 
             ConnectionString = "Server=" & (strServerName) & ";" & "Database=" & (strDatabaseName) & ";" & "User Id=" & (strUserName) & ";" & "Password=" & (strPassword) & ";"
-            ConString = ConnectionString
 
             ' Opening first checks server, database and login before either file is rewritten;
             ' a failed login is shown and leaves both files untouched.
             Try
-                con = New SqlConnection(ConString)
+                con = New SqlConnection(ConnectionString)
                 con.Open()
             Catch ex As Exception
                 Me.Cursor = Cursors.Default
@@ -148,7 +146,7 @@ Public Class Form1
             ' FileMode.Create truncates, so db1.txt always holds just this one line.
             Dim db1FileStrm As FileStream = New FileStream(txtFile2, FileMode.Create, FileAccess.Write, FileShare.None)
             Dim StrmWriter As StreamWriter = New StreamWriter(db1FileStrm)
-            StrmWriter.WriteLine(dbConnectionString.ToString())
+            StrmWriter.WriteLine(dbConnectionString)
 
             If Not (StrmWriter Is Nothing) Then
                 StrmWriter.Flush()
@@ -226,10 +224,8 @@ Public Class Form1
                 ' The new line goes last so Form1_Load, which fills the boxes from the last
                 ' settings line, shows it on the next start. Converting the same database again
                 ' adds another line that differs only in its @ number.
-                ColValue3 = ConfigString
-                file.WriteLine(ColValue3.ToString())
-                ColValue3 = "@End"
-                file.WriteLine(ColValue3.ToString())
+                file.WriteLine(ConfigString)
+                file.WriteLine("@End")
             Catch ex As Exception
             Finally
                 If Not (file Is Nothing) Then
@@ -264,7 +260,6 @@ Public Class Form1
     Public Sub AddDatabaseTables()
 
         Dim ConnectionString As String
-        Dim ConString As String
         Dim con As SqlConnection
         Dim cmd1 As SqlCommand
 
@@ -281,8 +276,7 @@ Public Class Form1
         dbName = ComboBox1.Text
 
         ConnectionString = "Server=" & (strServerName) & ";" & "Database=" & (strDatabaseName) & ";" & "User Id=" & (strUserName) & ";" & "Password=" & (strPassword) & ";"
-        ConString = ConnectionString
-        con = New SqlConnection(ConString)
+        con = New SqlConnection(ConnectionString)
         ' Opened outside the Try, so a failed connection raises out of this method instead of
         ' showing the failure message.
         con.Open()
